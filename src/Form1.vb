@@ -1073,11 +1073,13 @@ line001:
     Dim resultdata1 As String
     ' Both the short and long prefix are tried. Each Replace removes its prefix anywhere in the
     ' text, not only at the start.
+    ' The long prefix goes through String.Replace, which leaves a bare hive as "" where VB's Replace
+    ' of an empty string gives Nothing.
     If Strings.Left(TextBox1.Text, 5) = "HKCU\" Or Strings.Left(TextBox1.Text, 18) = "HKEY_CURRENT_USER\" Then
 
       resultdata1 = TextBox1.Text
       resultdata1 = Replace(resultdata1, "HKCU\", "")
-      resultdata1 = Replace(resultdata1, "HKEY_CURRENT_USER\", "")
+      resultdata1 = resultdata1.Replace("HKEY_CURRENT_USER\", "")
 
       keypath = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(resultdata1, False)
 
@@ -1085,7 +1087,7 @@ line001:
 
       resultdata1 = TextBox1.Text
       resultdata1 = Replace(resultdata1, "HKLM\", "")
-      resultdata1 = Replace(resultdata1, "HKEY_LOCAL_MACHINE\", "")
+      resultdata1 = resultdata1.Replace("HKEY_LOCAL_MACHINE\", "")
 
       keypath = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(resultdata1, False)
 
@@ -1093,7 +1095,7 @@ line001:
 
       resultdata1 = TextBox1.Text
       resultdata1 = Replace(resultdata1, "HKCR\", "")
-      resultdata1 = Replace(resultdata1, "HKEY_CLASSES_ROOT\", "")
+      resultdata1 = resultdata1.Replace("HKEY_CLASSES_ROOT\", "")
 
       keypath = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(resultdata1, False)
 
@@ -1101,7 +1103,7 @@ line001:
 
       resultdata1 = TextBox1.Text
       resultdata1 = Replace(resultdata1, "HKU\", "")
-      resultdata1 = Replace(resultdata1, "HKEY_USERS\", "")
+      resultdata1 = resultdata1.Replace("HKEY_USERS\", "")
 
       keypath = Microsoft.Win32.Registry.Users.OpenSubKey(resultdata1, False)
 
@@ -1111,7 +1113,7 @@ line001:
       ' Any text without one of the prefixes above ends up here and is opened under
       ' HKEY_CURRENT_CONFIG.
       resultdata1 = Replace(resultdata1, "HKCC\", "")
-      resultdata1 = Replace(resultdata1, "HKEY_CURRENT_CONFIG\", "")
+      resultdata1 = resultdata1.Replace("HKEY_CURRENT_CONFIG\", "")
       keypath = Microsoft.Win32.Registry.CurrentConfig.OpenSubKey(resultdata1, False)
     End If
 

@@ -23,6 +23,22 @@ Public Class FormTests
     Return lines.Skip(11).TakeWhile(Function(line) line <> "echo End").ToArray()
   End Function
 
+  ' Runs a handler that ends in a message box, closes the box as soon as it shows and returns its text.
+  Private Shared Function Message(form As GarraVia.Form1, handler As String) As String
+    Dim text As String = Nothing
+    Using timer As New Timer With {.Interval = 100}
+      AddHandler timer.Tick, Sub()
+                               For Each box In Application.OpenForms.Cast(Of Form).Where(Function(open) open.GetType().Name = "MessageBoxForm").ToArray()
+                                 text = CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
+                                 box.Close()
+                               Next
+                             End Sub
+      timer.Start()
+      Raise(form, handler)
+    End Using
+    Return text
+  End Function
+
   <Fact>
   Sub Start_OpensTheWindowAndKeepsRunning()
     Using program = Process.Start("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GarraVia.exe") & """")
@@ -88,6 +104,25 @@ Public Class FormTests
     Finally
       Registry.CurrentUser.DeleteSubKeyTree("software\garraviatest")
     End Try
+  End Sub
+
+  <Fact>
+  Sub LoadRegkey_RefusesAnEmptyBoxAMissingKeyAndABareHive()
+    Dim form = NewForm("old")
+    Assert.Equal("Nothing.", Message(form, "Button6_Click"))
+    Assert.Empty(Rows(form))
+    form.TextBox1.Text = "HKCU\software\garravia-missing"
+    Assert.Equal("Key not exists.", Message(form, "Button6_Click"))
+    For Each hive In {"HKCU\", "HKEY_CURRENT_USER\", "HKCC\"}
+      form.TextBox1.Text = hive
+      Assert.Equal("Can not select a root key.", Message(form, "Button6_Click"))
+    Next
+  End Sub
+
+  <Fact>
+  Sub ConvertToAddAndDel_RefuseAnEmptyGrid()
+    Assert.Equal("Nothing..", Message(NewForm(), "Button1_Click"))
+    Assert.Equal("Nothing..", Message(NewForm(), "Button5_Click"))
   End Sub
 
   <Fact>
