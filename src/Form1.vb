@@ -39,9 +39,9 @@ Public Class Form1
       ' Running from syswow64 makes the bare "reg.exe" resolve to the 32-bit copy, which works on
       ' the 32-bit registry view of 64-bit Windows. "&" joins commands on one batch line, so echo
       ' prints its text and cd still runs.
-      writer.WriteLine("echo x86 application's registry for x64 os & cd %windir% & cd syswow64")
+      writer.WriteLine("echo x86 application's registry for x64 os & cd /d %windir% & cd syswow64")
     Else
-      writer.WriteLine("echo default system32 directory & cd %windir% & cd system32")
+      writer.WriteLine("echo default system32 directory & cd /d %windir% & cd system32")
     End If
 
     Dim resultdata1 As String, resultdata2 As String, previousline As String, modcount As Integer, linecount As Integer, temptext As String
@@ -262,6 +262,9 @@ Public Class Form1
               joined = joined & "\"
             End If
           End If
+
+          joined = Replace(joined, "%", "%%")
+          joined = Replace(joined, """", "\""")
 
           writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & previousline & """ /v """" /t REG_MULTI_SZ /d """ & joined & """ /f")
 
@@ -543,9 +546,9 @@ Public Class Form1
     writer.WriteLine("echo Start")
 
     If CheckBox1.Checked Then
-      writer.WriteLine("echo x86 application's registry for x64 os & cd %windir% & cd syswow64")
+      writer.WriteLine("echo x86 application's registry for x64 os & cd /d %windir% & cd syswow64")
     Else
-      writer.WriteLine("echo default system32 directory & cd %windir% & cd system32")
+      writer.WriteLine("echo default system32 directory & cd /d %windir% & cd system32")
     End If
 
     Dim resultdata1 As String, resultdata2 As String, previousline As String, modcount As Integer, linecount As Integer
@@ -601,9 +604,8 @@ Public Class Form1
 
         ElseIf Strings.Left(temptext, 2) = "@=" Then '@=null  or  @= xx
 
-          ' Every "@=" form other than hex(b) reaches this branch. The default value is then
-          ' written as an add with /ve and no /d, not deleted.
-          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & previousline & """ /ve /f")
+          ' Every "@=" form other than hex(b) reaches this branch, and the default value is deleted.
+          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe delete """ & previousline & """ /ve /f")
 
         ElseIf Strings.Left(temptext, 1) = """" And Strings.Right(temptext, 1) = """" Then
 
@@ -1118,6 +1120,7 @@ line001:
     End If
 
     If keypath Is Nothing Then MsgBox("Key not exists.") : Exit Sub
+    keypath.Close()
     ' Input of only a hive prefix leaves an empty subkey path. It is refused even though the open
     ' above succeeded.
     If resultdata1.Length = 0 Then MsgBox("Can not select a root key.") : Exit Sub 'HKEY_CURRENT_USER\
@@ -1129,10 +1132,11 @@ line001:
     ' executable.
     myProcess.StartInfo.Arguments = " /e """ & Application.StartupPath & "\GarraVia_export.reg"" """ & TextBox1.Text & """"
     myProcess.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
+    ' An older export is deleted first, so a failed export loads nothing.
+    If File.Exists(Application.StartupPath & "\GarraVia_export.reg") Then Kill(Application.StartupPath & "\GarraVia_export.reg")
     myProcess.Start()
-    ' Waits at most one second for the export. The load below runs whether or not regedit has
-    ' finished.
-    myProcess.WaitForExit(1000)
+    ' The load below waits until regedit has finished the export.
+    myProcess.WaitForExit()
 
     If File.Exists(Application.StartupPath & "\GarraVia_export.reg") Then
 

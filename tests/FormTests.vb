@@ -101,8 +101,16 @@ Public Class FormTests
                     """List""=hex(7):61,00,00,00,62,00,00,00,00,00", """Path""=""C:\\50% \""q\""""", "@=""text""",
                     "Windows Registry Editor Version 5.00", "[HKEY_CURRENT_USER\software\garraviatest\child]", "[HKEY_CURRENT_USER\software\garraviatest]"},
                    loaded.Where(Function(line) line <> "").OrderBy(Function(line) line, StringComparer.Ordinal))
+
+      ' Without a hive the key opens under HKEY_CURRENT_CONFIG, but regedit fails to export it; the
+      ' older export must not be loaded in its place.
+      Registry.CurrentConfig.CreateSubKey("garraviatest").Close()
+      form.TextBox1.Text = "garraviatest"
+      Raise(form, "Button6_Click")
+      Assert.Empty(Rows(form))
     Finally
       Registry.CurrentUser.DeleteSubKeyTree("software\garraviatest")
+      Registry.CurrentConfig.DeleteSubKeyTree("garraviatest", False)
     End Try
   End Sub
 
@@ -134,7 +142,7 @@ Public Class FormTests
                        """M""=hex(7):61,00,00,00,00,00", """B""=hex:01,02")
     Raise(form, "Button1_Click")
     Dim add = " & reg.exe add ""HKEY_CURRENT_USER\Software\A"" "
-    Assert.Equal({"echo default system32 directory & cd %windir% & cd system32",
+    Assert.Equal({"echo default system32 directory & cd /d %windir% & cd system32",
                   "echo 003" & add & "/v ""Q"" /t REG_QWORD /d ""16384"" /f",
                   "echo 004" & add & "/ve /t REG_QWORD /d ""1"" /f",
                   "echo 005 & echo Created by Soltezo.example & echo do not delete this label",
@@ -158,7 +166,7 @@ Public Class FormTests
     form.CheckBox1.Checked = True
     form.CheckBox2.Checked = True
     Raise(form, "Button1_Click")
-    Assert.Equal({"echo x86 application's registry for x64 os & cd %windir% & cd syswow64",
+    Assert.Equal({"echo x86 application's registry for x64 os & cd /d %windir% & cd syswow64",
                   "echo 001 & reg.exe add ""HKEY_CURRENT_USER\Software\A"" /f",
                   "echo 001 & reg.exe delete ""HKEY_CURRENT_USER\Software\A"" /ve /f",
                   "echo 002" & add & "/v ""D"" /t REG_DWORD /d ""1"" /f"}, Commands("GarraVia_add.bat"))
@@ -186,12 +194,12 @@ Public Class FormTests
     form.CheckBox1.Checked = True
     Raise(form, "Button5_Click")
     Dim del = " & reg.exe delete ""HKEY_CURRENT_USER\Software\A"" "
-    Assert.Equal({"echo x86 application's registry for x64 os & cd %windir% & cd syswow64",
+    Assert.Equal({"echo x86 application's registry for x64 os & cd /d %windir% & cd syswow64",
                   "echo 002" & del & "/f",
                   "echo 003" & del & "/v ""Q"" /f",
                   "echo 004" & del & "/ve /f",
                   "echo 005 & echo Created by Soltezo.example & echo do not delete this label",
-                  "echo 005 & reg.exe add ""HKEY_CURRENT_USER\Software\A"" /ve /f",
+                  "echo 005" & del & "/ve /f",
                   "echo 006" & del & "/v ""S"" /f",
                   "echo 007" & del & "/v ""D"" /f",
                   "echo 008" & del & "/v ""E"" /f",
