@@ -1030,7 +1030,7 @@ line001:
     End Try
   End Sub
 
-  Private Sub dgv_CellContentClick(sender As Object, e As DataGridViewCellEventArgs) Handles dgv.CellClick
+  Private Sub dgv_CellClick(sender As Object, e As DataGridViewCellEventArgs) Handles dgv.CellClick
     Try
       ' Shows the clicked row's 1-based position and the row count. A click with no current row is
       ' ignored.
@@ -1055,7 +1055,7 @@ line001:
     whitespace()
   End Sub
 
-  Private Sub dgv_CellboubleClick_1(sender As Object, e As DataGridViewCellEventArgs) Handles dgv.CellDoubleClick
+  Private Sub dgv_CellDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles dgv.CellDoubleClick
     Try
       ' Double-clicking removes that line from the grid, so it takes no part in either script.
       dgv.Rows.RemoveAt(dgv.CurrentRow.Index)

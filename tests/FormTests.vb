@@ -215,7 +215,7 @@ Public Class FormTests
   Sub RowPosition_ShowsTheClickedRowAndTheCount()
     Dim form = NewForm("a", "b", "c")
     form.dgv.CurrentCell = form.dgv.Rows(1).Cells(0)
-    Raise(form, "dgv_CellContentClick", New DataGridViewCellEventArgs(0, 1))
+    Raise(form, "dgv_CellClick", New DataGridViewCellEventArgs(0, 1))
     Assert.Equal("2 / 3", form.Label1.Text)
   End Sub
 
@@ -223,7 +223,7 @@ Public Class FormTests
   Sub DropRow_RemovesTheDoubleClickedRow()
     Dim form = NewForm("a", "b", "c")
     form.dgv.CurrentCell = form.dgv.Rows(1).Cells(0)
-    Raise(form, "dgv_CellboubleClick_1", New DataGridViewCellEventArgs(0, 1))
+    Raise(form, "dgv_CellDoubleClick", New DataGridViewCellEventArgs(0, 1))
     Assert.Equal({"a", "c"}, Rows(form))
   End Sub
 
