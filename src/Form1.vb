@@ -44,20 +44,20 @@ Public Class Form1
       writer.WriteLine("echo default system32 directory & cd /d %windir% & cd system32")
     End If
 
-    Dim resultdata1 As String, resultdata2 As String, previousline As String, modcount As Integer, linecount As Integer, temptext As String
+    Dim valuename As String, valuedata As String, currentkey As String, modcount As Integer, linecount As Integer, line As String
 
-    resultdata1 = ""
-    resultdata2 = ""
+    valuename = ""
+    valuedata = ""
     ' This key is used for any value lines that come before the first [key] header.
-    previousline = "HKEY_CURRENT_USER\Software\test"
+    currentkey = "HKEY_CURRENT_USER\Software\test"
 
     linecount = 0
 
     For i = 0 To dgv.Rows.Count - 1
-      temptext = dgv.Rows(i).Cells(0).Value.ToString
+      line = dgv.Rows(i).Cells(0).Value.ToString
 
       ' Empty rows are skipped before counting, so the printed numbers count only non-empty rows.
-      If temptext.Length = 0 Then Continue For
+      If line.Length = 0 Then Continue For
 
       linecount += 1
       ' An extra label line is written before rows 5, 11, 17 and so on.
@@ -68,39 +68,39 @@ Public Class Form1
       End If
 
       '[HKEY_CURRENT_USER\Null]
-      If Strings.Left(temptext, 1) = "[" And Strings.Right(temptext, 1) = "]" Then
+      If Strings.Left(line, 1) = "[" And Strings.Right(line, 1) = "]" Then
         ' The brackets are stripped, leaving the key path that the value lines after it are
         ' written under.
-        previousline = Replace(temptext, "[", "")
-        previousline = Replace(previousline, "]", "")
+        currentkey = Replace(line, "[", "")
+        currentkey = Replace(currentkey, "]", "")
         ' A batch file expands %name%. Doubling each percent sign makes cmd pass a literal % on to
         ' reg.exe.
-        previousline = Replace(previousline, "%", "%%")
+        currentkey = Replace(currentkey, "%", "%%")
       End If
 
 
       ' Only lines that neither start with "[" nor end with "]" are treated as values. Every other
-      ' line goes to the key branch at the Else below and uses previousline as it stands.
-      If Not Strings.Left(temptext, 1) = "[" And Not Strings.Right(temptext, 1) = "]" Then '[HKEY_CURRENT_USER\Null] , no record.
+      ' line goes to the key branch at the Else below and uses currentkey as it stands.
+      If Not Strings.Left(line, 1) = "[" And Not Strings.Right(line, 1) = "]" Then '[HKEY_CURRENT_USER\Null] , no record.
 
         'reg`s pre condition
-        If temptext.Contains("""=hex(b):") Then '"D3D11TessellationTier"=hex(b):00,40,00,00,00,00,00,00
+        If line.Contains("""=hex(b):") Then '"D3D11TessellationTier"=hex(b):00,40,00,00,00,00,00,00
 
           'reg parsing
           Dim mch As System.Text.RegularExpressions.MatchCollection
           Dim regpattern As New System.Text.RegularExpressions.Regex("^""(?<Data1>.*)""=hex\(b\):(?<Data2>.*)$")
 
-          mch = regpattern.Matches(temptext.ToString)
-          resultdata1 = mch(0).Groups("Data1").Value
-          resultdata2 = mch(0).Groups("Data2").Value
+          mch = regpattern.Matches(line.ToString)
+          valuename = mch(0).Groups("Data1").Value
+          valuedata = mch(0).Groups("Data2").Value
 
           'for reg.exe`s condition
-          resultdata1 = Replace(resultdata1, "%", "%%")
+          valuename = Replace(valuename, "%", "%%")
           ' Inside a quoted reg.exe argument, \" stands for a literal quote.
-          resultdata1 = Replace(resultdata1, """", "\""")
+          valuename = Replace(valuename, """", "\""")
 
           'hex
-          resultdata2 = Replace(resultdata2, " ", "")
+          valuedata = Replace(valuedata, " ", "")
 
           'insert time
           Dim sb = New StringBuilder
@@ -108,7 +108,7 @@ Public Class Form1
           ' the colon below and only the byte is kept. The final vbCrLf leaves an empty entry with
           ' no colon, which the Contains check skips.
           Dim count = 100
-          For Each it In Split(resultdata2, ",")
+          For Each it In Split(valuedata, ",")
             count = count + 1
             sb.Append(count & ":" & it & vbCrLf)
           Next
@@ -135,20 +135,20 @@ Public Class Form1
           out = CLng("&h" & out & "")
 
           'print
-          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & previousline & """ /v """ & resultdata1 & """ /t REG_QWORD /d """ & out & """ /f")
+          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & currentkey & """ /v """ & valuename & """ /t REG_QWORD /d """ & out & """ /f")
 
-        ElseIf Strings.Left(temptext, 9) = "@=hex(b):" Then
+        ElseIf Strings.Left(line, 9) = "@=hex(b):" Then
 
           'reg parsing
-          resultdata2 = Replace(temptext, "@=hex(b):", "")
+          valuedata = Replace(line, "@=hex(b):", "")
 
           'hex
-          resultdata2 = Replace(resultdata2, " ", "")
+          valuedata = Replace(valuedata, " ", "")
 
           'insert time
           Dim sb = New StringBuilder
           Dim count = 100
-          For Each it In Split(resultdata2, ",")
+          For Each it In Split(valuedata, ",")
             count = count + 1
             sb.Append(count & ":" & it & vbCrLf)
           Next
@@ -170,47 +170,47 @@ Public Class Form1
           Dim out = sb2.ToString
           out = CLng("&h" & out & "")
 
-          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & previousline & """ /ve /t REG_QWORD /d """ & out & """ /f")
+          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & currentkey & """ /ve /t REG_QWORD /d """ & out & """ /f")
 
-        ElseIf Strings.Left(temptext, 1) = "@" And Strings.Right(temptext, 1) = """" Then '@="" or @="BOOL"
+        ElseIf Strings.Left(line, 1) = "@" And Strings.Right(line, 1) = """" Then '@="" or @="BOOL"
 
           'reg parsing
           Dim mch As System.Text.RegularExpressions.MatchCollection
           Dim regpattern As New System.Text.RegularExpressions.Regex("^\@=""(?<Data1>.*)\""$")
-          mch = regpattern.Matches(temptext.ToString)
-          resultdata1 = mch(0).Groups("Data1").Value
-          resultdata1 = Replace(resultdata1, "\\", "\")
-          If Not resultdata1 Is Nothing Then
+          mch = regpattern.Matches(line.ToString)
+          valuename = mch(0).Groups("Data1").Value
+          valuename = Replace(valuename, "\\", "\")
+          If Not valuename Is Nothing Then
             ' A backslash right before the closing quote on the command line would escape that
             ' quote. Doubling it keeps the argument closed.
-            If Strings.Right(resultdata1, 1) = "\" Then
-              resultdata1 = resultdata1 & "\"
+            If Strings.Right(valuename, 1) = "\" Then
+              valuename = valuename & "\"
             End If
           End If
-          resultdata1 = Replace(resultdata1, "%", "%%")
-          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & previousline & """ /v """" /d """ & resultdata1 & """ /f")
+          valuename = Replace(valuename, "%", "%%")
+          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & currentkey & """ /v """" /d """ & valuename & """ /f")
 
-        ElseIf Strings.Left(temptext, 6) = "@=hex:" Then '@=hex:8a,3c....
+        ElseIf Strings.Left(line, 6) = "@=hex:" Then '@=hex:8a,3c....
 
-          resultdata2 = Replace(temptext, "@=hex:", "")
-          resultdata2 = Replace(resultdata2, " ", "")
-          resultdata2 = Replace(resultdata2, ",", "")
+          valuedata = Replace(line, "@=hex:", "")
+          valuedata = Replace(valuedata, " ", "")
+          valuedata = Replace(valuedata, ",", "")
 
           ' REG_BINARY data goes to reg.exe as one unbroken hex string: 8a,3c,00 becomes 8a3c00.
-          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & previousline & """ /ve /t REG_BINARY /d """ & resultdata2 & """ /f")
+          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & currentkey & """ /ve /t REG_BINARY /d """ & valuedata & """ /f")
 
-        ElseIf Strings.Left(temptext, 9) = "@=hex(2):" Then '@=hex(2):8a,3c....
+        ElseIf Strings.Left(line, 9) = "@=hex(2):" Then '@=hex(2):8a,3c....
 
-          resultdata2 = Replace(temptext, "@=hex(2):", "")
-          resultdata2 = Replace(resultdata2, " ", "")
-          resultdata2 = Replace(resultdata2, ",", "")
+          valuedata = Replace(line, "@=hex(2):", "")
+          valuedata = Replace(valuedata, " ", "")
+          valuedata = Replace(valuedata, ",", "")
 
           Dim extractedlist As New List(Of String)()
           ' The data is UTF-16LE, four hex digits per character once spaces and commas are gone.
           ' Only whole groups are read, so a trailing partial group is dropped. "2000" maps
           ' straight to a space and "0000" to the "\0" marker.
-          For i2 As Integer = 4 To resultdata2.Length Step 4
-            Dim char1 As String = resultdata2.Substring(i2 - 4, 4)
+          For i2 As Integer = 4 To valuedata.Length Step 4
+            Dim char1 As String = valuedata.Substring(i2 - 4, 4)
             If char1 = "2000" Then
               extractedlist.Add(" ")
             ElseIf char1 = "0000" Then
@@ -233,16 +233,16 @@ Public Class Form1
           joined = Replace(joined, "%", "%%")
           joined = Replace(joined, """", "\""")
 
-          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & previousline & """ /v """" /t REG_EXPAND_SZ /d """ & joined & """ /f")
+          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & currentkey & """ /v """" /t REG_EXPAND_SZ /d """ & joined & """ /f")
 
 
-        ElseIf Strings.Left(temptext, 9) = "@=hex(7):" Then '@=hex(7):
-          resultdata2 = Replace(temptext, "@=hex(7):", "")
-          resultdata2 = Replace(resultdata2, " ", "")
-          resultdata2 = Replace(resultdata2, ",", "")
+        ElseIf Strings.Left(line, 9) = "@=hex(7):" Then '@=hex(7):
+          valuedata = Replace(line, "@=hex(7):", "")
+          valuedata = Replace(valuedata, " ", "")
+          valuedata = Replace(valuedata, ",", "")
           Dim extractedlist As New List(Of String)()
-          For i2 As Integer = 4 To resultdata2.Length Step 4
-            Dim char1 As String = resultdata2.Substring(i2 - 4, 4)
+          For i2 As Integer = 4 To valuedata.Length Step 4
+            Dim char1 As String = valuedata.Substring(i2 - 4, 4)
             If char1 = "2000" Then
               extractedlist.Add(" ")
             ElseIf char1 = "0000" Then
@@ -266,101 +266,101 @@ Public Class Form1
           joined = Replace(joined, "%", "%%")
           joined = Replace(joined, """", "\""")
 
-          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & previousline & """ /v """" /t REG_MULTI_SZ /d """ & joined & """ /f")
+          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & currentkey & """ /v """" /t REG_MULTI_SZ /d """ & joined & """ /f")
 
-        ElseIf Strings.Left(temptext, 8) = "@=dword:" Then
+        ElseIf Strings.Left(line, 8) = "@=dword:" Then
 
-          resultdata2 = Replace(temptext, "@=dword:", "")
-          resultdata2 = Replace(resultdata2, " ", "")
+          valuedata = Replace(line, "@=dword:", "")
+          valuedata = Replace(valuedata, " ", "")
 
           ' The dword is hex in the .reg file and is written here in decimal: 00015180 becomes
           ' 86400.
-          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & previousline & """ /v """" /t REG_DWORD /d """ & CLng("&H" & resultdata2) & """ /f")
+          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & currentkey & """ /v """" /t REG_DWORD /d """ & CLng("&H" & valuedata) & """ /f")
 
-        ElseIf Strings.Left(temptext, 1) = """" And Strings.Right(temptext, 1) = """" Then
+        ElseIf Strings.Left(line, 1) = """" And Strings.Right(line, 1) = """" Then
 
           'reg parsing
           Dim mch As System.Text.RegularExpressions.MatchCollection
           Dim regpattern As New System.Text.RegularExpressions.Regex("^""(?<Data1>.*)""=""(?<Data2>.*)""$")
 
-          mch = regpattern.Matches(temptext.ToString)
-          resultdata1 = mch(0).Groups("Data1").Value
-          resultdata2 = mch(0).Groups("Data2").Value
+          mch = regpattern.Matches(line.ToString)
+          valuename = mch(0).Groups("Data1").Value
+          valuedata = mch(0).Groups("Data2").Value
 
           'for reg.exe`s condition
-          resultdata1 = Replace(resultdata1, "%", "%%")
-          resultdata1 = Replace(resultdata1, """", "\""")
+          valuename = Replace(valuename, "%", "%%")
+          valuename = Replace(valuename, """", "\""")
           ' Order matters here. Quotes are escaped before "\\" is collapsed, so a .reg escaped
           ' quote \" first becomes \\" and then \" again, which reg.exe reads as a literal quote.
           ' A .reg "\\" ends as one backslash.
-          resultdata1 = Replace(resultdata1, "\\", "\")
+          valuename = Replace(valuename, "\\", "\")
 
-          resultdata2 = Replace(resultdata2, "%", "%%")
-          resultdata2 = Replace(resultdata2, """", "\""")
-          resultdata2 = Replace(resultdata2, "\\", "\")
+          valuedata = Replace(valuedata, "%", "%%")
+          valuedata = Replace(valuedata, """", "\""")
+          valuedata = Replace(valuedata, "\\", "\")
 
-          If Not resultdata1 Is Nothing Then
-            If Strings.Right(resultdata1, 1) = "\" Then resultdata1 = resultdata1 & "\"
+          If Not valuename Is Nothing Then
+            If Strings.Right(valuename, 1) = "\" Then valuename = valuename & "\"
           End If
 
-          If Not resultdata2 Is Nothing Then
-            If Strings.Right(resultdata2.ToString, 1) = "\" Then resultdata2 = resultdata2 & "\"
+          If Not valuedata Is Nothing Then
+            If Strings.Right(valuedata.ToString, 1) = "\" Then valuedata = valuedata & "\"
           End If
 
-          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & previousline & """ /v """ & resultdata1 & """ /d """ & resultdata2 & """ /f")
+          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & currentkey & """ /v """ & valuename & """ /d """ & valuedata & """ /f")
 
-        ElseIf temptext.Contains("""=dword:") Then '"DynamicWakeAlarmMaximumSeconds"=dword:00015180
+        ElseIf line.Contains("""=dword:") Then '"DynamicWakeAlarmMaximumSeconds"=dword:00015180
 
           'reg parsing
           Dim mch As System.Text.RegularExpressions.MatchCollection
           Dim regpattern As New System.Text.RegularExpressions.Regex("^""(?<Data1>.*)""=dword:(?<Data2>.*)$")
 
-          mch = regpattern.Matches(temptext.ToString)
-          resultdata1 = mch(0).Groups("Data1").Value
-          resultdata2 = mch(0).Groups("Data2").Value
+          mch = regpattern.Matches(line.ToString)
+          valuename = mch(0).Groups("Data1").Value
+          valuedata = mch(0).Groups("Data2").Value
           'for reg.exe`s condition
-          resultdata1 = Replace(resultdata1, "%", "%%")
-          resultdata1 = Replace(resultdata1, """", "\""")
-          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & previousline & """ /v """ & Replace(resultdata1, "\\", "\") & """ /t REG_DWORD /d """ & CLng("&H" & resultdata2) & """ /f")
+          valuename = Replace(valuename, "%", "%%")
+          valuename = Replace(valuename, """", "\""")
+          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & currentkey & """ /v """ & Replace(valuename, "\\", "\") & """ /t REG_DWORD /d """ & CLng("&H" & valuedata) & """ /f")
 
-        ElseIf temptext.Contains("""=hex(0):") Then '"European ReferenceWhite"=hex(0):
+        ElseIf line.Contains("""=hex(0):") Then '"European ReferenceWhite"=hex(0):
 
           'reg parsing
           Dim mch As System.Text.RegularExpressions.MatchCollection
           Dim regpattern As New System.Text.RegularExpressions.Regex("^""(?<Data1>.*)""=hex\(0\):$")
 
-          mch = regpattern.Matches(temptext.ToString)
-          resultdata1 = mch(0).Groups("Data1").Value
+          mch = regpattern.Matches(line.ToString)
+          valuename = mch(0).Groups("Data1").Value
 
-          resultdata1 = Replace(resultdata1, "%", "%%")
-          resultdata1 = Replace(resultdata1, """", "\""")
+          valuename = Replace(valuename, "%", "%%")
+          valuename = Replace(valuename, """", "\""")
           ' REG_NONE is written with no /d, so the value is created with no data.
-          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & previousline & """ /v """ & resultdata1 & """ /t REG_NONE /f")
+          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & currentkey & """ /v """ & valuename & """ /t REG_NONE /f")
 
 
-        ElseIf temptext.Contains("""=hex(2):") Then '"SharedDir"=hex(2):28,00,70,00,72,00,6f,00,67,00,72
+        ElseIf line.Contains("""=hex(2):") Then '"SharedDir"=hex(2):28,00,70,00,72,00,6f,00,67,00,72
 
           'reg parsing
           Dim mch As System.Text.RegularExpressions.MatchCollection
           Dim regpattern As New System.Text.RegularExpressions.Regex("^""(?<Data1>.*)""=hex\(2\):(?<Data2>.*)$")
 
-          mch = regpattern.Matches(temptext.ToString)
-          resultdata1 = mch(0).Groups("Data1").Value
-          resultdata2 = mch(0).Groups("Data2").Value
+          mch = regpattern.Matches(line.ToString)
+          valuename = mch(0).Groups("Data1").Value
+          valuedata = mch(0).Groups("Data2").Value
 
           'for reg.exe`s condition
-          resultdata1 = Replace(resultdata1, "\\", "\")
+          valuename = Replace(valuename, "\\", "\")
 
           'printable or none printable : printable only
-          If Not resultdata1 Is Nothing Then
-            If Strings.Right(resultdata1, 1) = "\" Then resultdata1 = resultdata1 & "\"
+          If Not valuename Is Nothing Then
+            If Strings.Right(valuename, 1) = "\" Then valuename = valuename & "\"
           End If
 
-          resultdata2 = Replace(resultdata2, " ", "")
-          resultdata2 = Replace(resultdata2, ",", "")
+          valuedata = Replace(valuedata, " ", "")
+          valuedata = Replace(valuedata, ",", "")
           Dim extractedlist As New List(Of String)()
-          For i2 As Integer = 4 To resultdata2.Length Step 4
-            Dim char1 As String = resultdata2.Substring(i2 - 4, 4)
+          For i2 As Integer = 4 To valuedata.Length Step 4
+            Dim char1 As String = valuedata.Substring(i2 - 4, 4)
             If char1 = "2000" Then
               extractedlist.Add(" ")
             ElseIf char1 = "0000" Then
@@ -380,38 +380,38 @@ Public Class Form1
           End If
 
           'for reg.exe`s condition
-          resultdata1 = Replace(resultdata1, "%", "%%")
-          resultdata1 = Replace(resultdata1, """", "\""")
+          valuename = Replace(valuename, "%", "%%")
+          valuename = Replace(valuename, """", "\""")
           joined = Replace(joined, "%", "%%")
           joined = Replace(joined, """", "\""")
 
-          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & previousline & """ /v """ & resultdata1 & """ /t REG_EXPAND_SZ /d """ & joined & """ /f")
+          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & currentkey & """ /v """ & valuename & """ /t REG_EXPAND_SZ /d """ & joined & """ /f")
 
 
-        ElseIf temptext.Contains("""=hex(7):") Then '"_CAN_FORCE_FULL_UPDATE_AS_REBOOT"=hex(7):
+        ElseIf line.Contains("""=hex(7):") Then '"_CAN_FORCE_FULL_UPDATE_AS_REBOOT"=hex(7):
 
           'reg parsing
           Dim mch As System.Text.RegularExpressions.MatchCollection
           Dim regpattern As New System.Text.RegularExpressions.Regex("^""(?<Data1>.*)""=hex\(7\):(?<Data2>.*)$")
 
-          mch = regpattern.Matches(temptext.ToString)
+          mch = regpattern.Matches(line.ToString)
 
-          resultdata1 = mch(0).Groups("Data1").Value
-          resultdata2 = mch(0).Groups("Data2").Value
-          resultdata1 = Replace(resultdata1, "\\", "\")
-          resultdata1 = Replace(resultdata1, "%", "%%")
-          resultdata1 = Replace(resultdata1, """", "\""")
+          valuename = mch(0).Groups("Data1").Value
+          valuedata = mch(0).Groups("Data2").Value
+          valuename = Replace(valuename, "\\", "\")
+          valuename = Replace(valuename, "%", "%%")
+          valuename = Replace(valuename, """", "\""")
 
           'printable or none printable : printable only
-          If Not resultdata1 Is Nothing Then
-            If Strings.Right(resultdata1, 1) = "\" Then resultdata1 = resultdata1 & "\"
+          If Not valuename Is Nothing Then
+            If Strings.Right(valuename, 1) = "\" Then valuename = valuename & "\"
           End If
 
-          resultdata2 = Replace(resultdata2, " ", "")
-          resultdata2 = Replace(resultdata2, ",", "")
+          valuedata = Replace(valuedata, " ", "")
+          valuedata = Replace(valuedata, ",", "")
           Dim extractedlist As New List(Of String)()
-          For i2 As Integer = 4 To resultdata2.Length Step 4
-            Dim char1 As String = resultdata2.Substring(i2 - 4, 4)
+          For i2 As Integer = 4 To valuedata.Length Step 4
+            Dim char1 As String = valuedata.Substring(i2 - 4, 4)
             If char1 = "2000" Then
               extractedlist.Add(" ")
             ElseIf char1 = "0000" Then
@@ -438,9 +438,9 @@ Public Class Form1
           joined = Replace(joined, "%", "%%")
           joined = Replace(joined, """", "\""")
 
-          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & previousline & """ /v """ & resultdata1 & """ /t REG_MULTI_SZ /d """ & joined & """ /f")
+          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & currentkey & """ /v """ & valuename & """ /t REG_MULTI_SZ /d """ & joined & """ /f")
 
-        ElseIf temptext.Contains("""=hex:") Then  'Windows Registry Editor Version 5.00
+        ElseIf line.Contains("""=hex:") Then  'Windows Registry Editor Version 5.00
           '[HKEY_CURRENT_USER\Control Panel\Colors]
           '"ActiveClusterAlternativeColor"=hex:8a,3c,00,00,80,ba,00,00,00,00,00,00,00,00,00,00
           'reg parsing 
@@ -448,28 +448,28 @@ Public Class Form1
 
           Dim regpattern As New System.Text.RegularExpressions.Regex("^""(?<Data1>.*)""=hex:(?<Data2>.*)$")
 
-          mch = regpattern.Matches(temptext.ToString)
+          mch = regpattern.Matches(line.ToString)
 
-          resultdata1 = mch(0).Groups("Data1").Value
-          resultdata2 = mch(0).Groups("Data2").Value
+          valuename = mch(0).Groups("Data1").Value
+          valuedata = mch(0).Groups("Data2").Value
 
-          resultdata1 = Replace(resultdata1, "\\", "\")
+          valuename = Replace(valuename, "\\", "\")
 
           'printable or none printable : printable only
-          If Not resultdata1 Is Nothing Then
+          If Not valuename Is Nothing Then
 
-            If Strings.Right(resultdata1, 1) = "\" Then resultdata1 = resultdata1 & "\"
+            If Strings.Right(valuename, 1) = "\" Then valuename = valuename & "\"
           End If
 
-          resultdata2 = Replace(resultdata2, " ", "")
-          resultdata2 = Replace(resultdata2, ",", "")
+          valuedata = Replace(valuedata, " ", "")
+          valuedata = Replace(valuedata, ",", "")
 
 
           'for reg.exe`s condition
-          resultdata1 = Replace(resultdata1, "%", "%%")
-          resultdata1 = Replace(resultdata1, """", "\""")
+          valuename = Replace(valuename, "%", "%%")
+          valuename = Replace(valuename, """", "\""")
 
-          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & previousline & """ /v """ & resultdata1 & """ /t REG_BINARY /d """ & resultdata2 & """ /f")
+          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & currentkey & """ /v """ & valuename & """ /t REG_BINARY /d """ & valuedata & """ /f")
 
 
         Else
@@ -487,8 +487,8 @@ Public Class Form1
         ' Without this box a [key] header writes nothing, and the key only comes into being
         ' through its values. With it, the key is created and then its default value is deleted.
         If CheckBox2.Checked Then
-          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & previousline & """ /f")
-          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe delete """ & previousline & """ /ve /f")
+          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & currentkey & """ /f")
+          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe delete """ & currentkey & """ /ve /f")
 
         End If
 
@@ -551,18 +551,18 @@ Public Class Form1
       writer.WriteLine("echo default system32 directory & cd /d %windir% & cd system32")
     End If
 
-    Dim resultdata1 As String, resultdata2 As String, previousline As String, modcount As Integer, linecount As Integer
+    Dim valuename As String, valuedata As String, currentkey As String, modcount As Integer, linecount As Integer
 
-    resultdata1 = ""
-    resultdata2 = ""
-    previousline = "HKEY_CURRENT_USER\Software\test"
+    valuename = ""
+    valuedata = ""
+    currentkey = "HKEY_CURRENT_USER\Software\test"
 
     linecount = 0
 
     For i = 0 To dgv.Rows.Count - 1
-      Dim temptext As String = dgv.Rows(i).Cells(0).Value.ToString
+      Dim line As String = dgv.Rows(i).Cells(0).Value.ToString
 
-      If temptext.Length = 0 Then Continue For
+      If line.Length = 0 Then Continue For
 
       linecount += 1
       modcount = linecount Mod 6
@@ -572,156 +572,156 @@ Public Class Form1
       End If
 
       '[HKEY_CURRENT_USER\Null]
-      If Strings.Left(temptext, 1) = "[" And Strings.Right(temptext, 1) = "]" Then
-        previousline = Replace(temptext, "[", "")
-        previousline = Replace(previousline, "]", "")
-        previousline = Replace(previousline, "%", "%%")
+      If Strings.Left(line, 1) = "[" And Strings.Right(line, 1) = "]" Then
+        currentkey = Replace(line, "[", "")
+        currentkey = Replace(currentkey, "]", "")
+        currentkey = Replace(currentkey, "%", "%%")
       End If
 
-      If Not Strings.Left(temptext, 1) = "[" And Not Strings.Right(temptext, 1) = "]" Then '[HKEY_CURRENT_USER\Null] , no record.
+      If Not Strings.Left(line, 1) = "[" And Not Strings.Right(line, 1) = "]" Then '[HKEY_CURRENT_USER\Null] , no record.
 
         'reg`s pre condition
-        If temptext.Contains("""=hex(b):") Then '"D3D11TessellationTier"=hex(b):00,40,00,00,00,00,00,00
+        If line.Contains("""=hex(b):") Then '"D3D11TessellationTier"=hex(b):00,40,00,00,00,00,00,00
 
           'reg parsing
           Dim mch As System.Text.RegularExpressions.MatchCollection
           Dim regpattern As New System.Text.RegularExpressions.Regex("^""(?<Data1>.*)""=hex\(b\):(?<Data2>.*)$")
 
-          mch = regpattern.Matches(temptext.ToString)
+          mch = regpattern.Matches(line.ToString)
           ' In the delete script only the value name is parsed, and the data group is ignored.
-          resultdata1 = mch(0).Groups("Data1").Value
+          valuename = mch(0).Groups("Data1").Value
 
           'for reg.exe`s condition
-          resultdata1 = Replace(resultdata1, "%", "%%")
-          resultdata1 = Replace(resultdata1, """", "\""")
-          resultdata1 = Replace(resultdata1, "\\", "\")
-          If Strings.Right(resultdata1, 1) = "\" Then resultdata1 = resultdata1 & "\"
-          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe delete """ & previousline & """ /v """ & resultdata1 & """ /f")
+          valuename = Replace(valuename, "%", "%%")
+          valuename = Replace(valuename, """", "\""")
+          valuename = Replace(valuename, "\\", "\")
+          If Strings.Right(valuename, 1) = "\" Then valuename = valuename & "\"
+          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe delete """ & currentkey & """ /v """ & valuename & """ /f")
 
-        ElseIf Strings.Left(temptext, 9) = "@=hex(b):" Then
+        ElseIf Strings.Left(line, 9) = "@=hex(b):" Then
 
-          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe delete """ & previousline & """ /ve /f")
+          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe delete """ & currentkey & """ /ve /f")
 
-        ElseIf Strings.Left(temptext, 2) = "@=" Then '@=null  or  @= xx
+        ElseIf Strings.Left(line, 2) = "@=" Then '@=null  or  @= xx
 
           ' Every "@=" form other than hex(b) reaches this branch, and the default value is deleted.
-          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe delete """ & previousline & """ /ve /f")
+          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe delete """ & currentkey & """ /ve /f")
 
-        ElseIf Strings.Left(temptext, 1) = """" And Strings.Right(temptext, 1) = """" Then
+        ElseIf Strings.Left(line, 1) = """" And Strings.Right(line, 1) = """" Then
 
           'reg parsing
           Dim mch As System.Text.RegularExpressions.MatchCollection
           Dim regpattern As New System.Text.RegularExpressions.Regex("^""(?<Data1>.*)""=""(?<Data2>.*)""$")
 
-          mch = regpattern.Matches(temptext.ToString)
-          resultdata1 = mch(0).Groups("Data1").Value
+          mch = regpattern.Matches(line.ToString)
+          valuename = mch(0).Groups("Data1").Value
 
           'for reg.exe`s condition
-          resultdata1 = Replace(resultdata1, "%", "%%")
-          resultdata1 = Replace(resultdata1, """", "\""")
-          resultdata1 = Replace(resultdata1, "\\", "\")
-          If Strings.Right(resultdata1, 1) = "\" Then resultdata1 = resultdata1 & "\"
+          valuename = Replace(valuename, "%", "%%")
+          valuename = Replace(valuename, """", "\""")
+          valuename = Replace(valuename, "\\", "\")
+          If Strings.Right(valuename, 1) = "\" Then valuename = valuename & "\"
 
-          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe delete """ & previousline & """ /v """ & resultdata1 & """ /f")
+          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe delete """ & currentkey & """ /v """ & valuename & """ /f")
 
-        ElseIf Strings.Left(temptext, 8) = "@=dword:" Then '@=dword: old_win : @="" . win8 : @=dword: , just version attribute. item not existise so this value
+        ElseIf Strings.Left(line, 8) = "@=dword:" Then '@=dword: old_win : @="" . win8 : @=dword: , just version attribute. item not existise so this value
 
-          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe delete """ & previousline & """ /ve /f")
+          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe delete """ & currentkey & """ /ve /f")
 
-        ElseIf Strings.Left(temptext, 9) = "@=hex(7):" Then 'version_7zFM
+        ElseIf Strings.Left(line, 9) = "@=hex(7):" Then 'version_7zFM
 
-          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe delete """ & previousline & """ /ve /f")
+          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe delete """ & currentkey & """ /ve /f")
 
-        ElseIf Strings.Left(temptext, 9) = "@=hex(2):" Then '"SharedDir"=hex(2):28,00,70,00,72,00,6f,00,67,00,72
+        ElseIf Strings.Left(line, 9) = "@=hex(2):" Then '"SharedDir"=hex(2):28,00,70,00,72,00,6f,00,67,00,72
 
-          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe delete """ & previousline & """ /ve /f")
-
-
-        ElseIf Strings.Left(temptext, 6) = "@=hex:" Then '@=hex:8a,3c....
-
-          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe delete """ & previousline & """ /ve /f")
+          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe delete """ & currentkey & """ /ve /f")
 
 
-        ElseIf temptext.Contains("""=dword:") Then
+        ElseIf Strings.Left(line, 6) = "@=hex:" Then '@=hex:8a,3c....
+
+          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe delete """ & currentkey & """ /ve /f")
+
+
+        ElseIf line.Contains("""=dword:") Then
           '"Color"=dword:ff333333
 
           'reg parsing
           Dim mch As System.Text.RegularExpressions.MatchCollection
           Dim regpattern As New System.Text.RegularExpressions.Regex("^""(?<Data1>.*)""=dword:(?<Data2>.*)$")
 
-          mch = regpattern.Matches(temptext.ToString)
-          resultdata1 = mch(0).Groups("Data1").Value
+          mch = regpattern.Matches(line.ToString)
+          valuename = mch(0).Groups("Data1").Value
           'for reg.exe`s condition
-          resultdata1 = Replace(resultdata1, "%", "%%")
-          resultdata1 = Replace(resultdata1, """", "\""")
-          resultdata1 = Replace(resultdata1, "\\", "\")
-          If Strings.Right(resultdata1, 1) = "\" Then resultdata1 = resultdata1 & "\"
-          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe delete """ & previousline & """ /v """ & Replace(resultdata1, "\\", "\") & """ /f")
+          valuename = Replace(valuename, "%", "%%")
+          valuename = Replace(valuename, """", "\""")
+          valuename = Replace(valuename, "\\", "\")
+          If Strings.Right(valuename, 1) = "\" Then valuename = valuename & "\"
+          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe delete """ & currentkey & """ /v """ & Replace(valuename, "\\", "\") & """ /f")
 
-        ElseIf temptext.Contains("""=hex(2):") Then '"SharedDir"=hex(2):28,00,70,00,72,00,6f,00,67,00,72
+        ElseIf line.Contains("""=hex(2):") Then '"SharedDir"=hex(2):28,00,70,00,72,00,6f,00,67,00,72
 
           'reg parsing
           Dim mch As System.Text.RegularExpressions.MatchCollection
           Dim regpattern As New System.Text.RegularExpressions.Regex("^""(?<Data1>.*)""=hex\(2\):(?<Data2>.*)$")
 
-          mch = regpattern.Matches(temptext.ToString)
-          resultdata1 = mch(0).Groups("Data1").Value
+          mch = regpattern.Matches(line.ToString)
+          valuename = mch(0).Groups("Data1").Value
 
           'for reg.exe`s condition
-          resultdata1 = Replace(resultdata1, "%", "%%")
-          resultdata1 = Replace(resultdata1, """", "\""")
-          resultdata1 = Replace(resultdata1, "\\", "\")
-          If Strings.Right(resultdata1, 1) = "\" Then resultdata1 = resultdata1 & "\"
-          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe delete """ & previousline & """ /v """ & resultdata1 & """ /f")
+          valuename = Replace(valuename, "%", "%%")
+          valuename = Replace(valuename, """", "\""")
+          valuename = Replace(valuename, "\\", "\")
+          If Strings.Right(valuename, 1) = "\" Then valuename = valuename & "\"
+          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe delete """ & currentkey & """ /v """ & valuename & """ /f")
 
 
-        ElseIf temptext.Contains("""=hex(7):") Then 'elastic  and gimp
+        ElseIf line.Contains("""=hex(7):") Then 'elastic  and gimp
 
 
           'reg parsing
           Dim mch As System.Text.RegularExpressions.MatchCollection
           Dim regpattern As New System.Text.RegularExpressions.Regex("^""(?<Data1>.*)""=hex\(7\):(?<Data2>.*)$")
 
-          mch = regpattern.Matches(temptext.ToString)
-          resultdata1 = mch(0).Groups("Data1").Value
+          mch = regpattern.Matches(line.ToString)
+          valuename = mch(0).Groups("Data1").Value
 
           'for reg.exe`s condition
-          resultdata1 = Replace(resultdata1, "%", "%%")
-          resultdata1 = Replace(resultdata1, """", "\""")
-          resultdata1 = Replace(resultdata1, "\\", "\")
-          If Strings.Right(resultdata1, 1) = "\" Then resultdata1 = resultdata1 & "\"
-          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe delete """ & previousline & """ /v """ & resultdata1 & """ /f")
+          valuename = Replace(valuename, "%", "%%")
+          valuename = Replace(valuename, """", "\""")
+          valuename = Replace(valuename, "\\", "\")
+          If Strings.Right(valuename, 1) = "\" Then valuename = valuename & "\"
+          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe delete """ & currentkey & """ /v """ & valuename & """ /f")
 
-        ElseIf temptext.Contains("""=hex:") Then
+        ElseIf line.Contains("""=hex:") Then
 
           'reg parsing
           Dim mch As System.Text.RegularExpressions.MatchCollection
           Dim regpattern As New System.Text.RegularExpressions.Regex("^""(?<Data1>.*)""=hex:(?<Data2>.*)$")
 
-          mch = regpattern.Matches(temptext.ToString)
-          resultdata1 = mch(0).Groups("Data1").Value
+          mch = regpattern.Matches(line.ToString)
+          valuename = mch(0).Groups("Data1").Value
           'for reg.exe`s condition
-          resultdata1 = Replace(resultdata1, "%", "%%")
-          resultdata1 = Replace(resultdata1, """", "\""")
-          resultdata1 = Replace(resultdata1, "\\", "\")
-          If Strings.Right(resultdata1, 1) = "\" Then resultdata1 = resultdata1 & "\"
-          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe delete """ & previousline & """ /v """ & resultdata1 & """ /f")
+          valuename = Replace(valuename, "%", "%%")
+          valuename = Replace(valuename, """", "\""")
+          valuename = Replace(valuename, "\\", "\")
+          If Strings.Right(valuename, 1) = "\" Then valuename = valuename & "\"
+          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe delete """ & currentkey & """ /v """ & valuename & """ /f")
 
-        ElseIf temptext.Contains("""=hex(0):") Then '"European ReferenceWhite"=hex(0):
+        ElseIf line.Contains("""=hex(0):") Then '"European ReferenceWhite"=hex(0):
 
           'reg parsing
           Dim mch As System.Text.RegularExpressions.MatchCollection
           Dim regpattern As New System.Text.RegularExpressions.Regex("^""(?<Data1>.*)""=hex\(0\):(?<Data2>.*)$")
 
-          mch = regpattern.Matches(temptext.ToString)
-          resultdata1 = mch(0).Groups("Data1").Value
+          mch = regpattern.Matches(line.ToString)
+          valuename = mch(0).Groups("Data1").Value
 
           'for reg.exe`s condition
-          resultdata1 = Replace(resultdata1, "%", "%%")
-          resultdata1 = Replace(resultdata1, """", "\""")
-          resultdata1 = Replace(resultdata1, "\\", "\")
-          If Strings.Right(resultdata1, 1) = "\" Then resultdata1 = resultdata1 & "\"
-          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe delete """ & previousline & """ /v """ & resultdata1 & """ /f")
+          valuename = Replace(valuename, "%", "%%")
+          valuename = Replace(valuename, """", "\""")
+          valuename = Replace(valuename, "\\", "\")
+          If Strings.Right(valuename, 1) = "\" Then valuename = valuename & "\"
+          writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe delete """ & currentkey & """ /v """ & valuename & """ /f")
 
         Else
 
@@ -734,7 +734,7 @@ Public Class Form1
 
         ' reg delete on a key with /f removes the key along with all its subkeys and values,
         ' without asking.
-        writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe delete """ & previousline & """ /f")
+        writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe delete """ & currentkey & """ /f")
 
       End If
 
