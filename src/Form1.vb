@@ -836,18 +836,18 @@ Public Class Form1
   ''' <summary>
   ''' Each pair of hex digits becomes one character through Chr: "4142" gives "AB".
   ''' </summary>
-  Private Function bintohex(ByVal HexString As String) As String
+  Private Function HexToText(ByVal HexString As String) As String
     Dim Length As Integer = HexString.Length - 1
 
-    Dim resultdata3 As New StringBuilder()
+    Dim sb As New StringBuilder()
     Dim AnHex As String = ""
 
     For i As Integer = 0 To Length Step 2
       AnHex = HexString(i) & HexString(i + 1)
-      resultdata3.Append(Chr(Val("&h" & AnHex & "")))
+      sb.Append(Chr(Val("&h" & AnHex & "")))
     Next
 
-    Return resultdata3.ToString
+    Return sb.ToString
 
   End Function
 
@@ -1071,59 +1071,59 @@ line001:
 
     If TextBox1.Text.Length = 0 Then MsgBox("Nothing.") : Exit Sub
 
-    Dim keypath As RegistryKey
-    Dim resultdata1 As String
+    Dim subkey As RegistryKey
+    Dim subkeypath As String
     ' Both the short and long prefix are tried. Each Replace removes its prefix anywhere in the
     ' text, not only at the start.
     ' The long prefix goes through String.Replace, which leaves a bare hive as "" where VB's Replace
     ' of an empty string gives Nothing.
     If Strings.Left(TextBox1.Text, 5) = "HKCU\" Or Strings.Left(TextBox1.Text, 18) = "HKEY_CURRENT_USER\" Then
 
-      resultdata1 = TextBox1.Text
-      resultdata1 = Replace(resultdata1, "HKCU\", "")
-      resultdata1 = resultdata1.Replace("HKEY_CURRENT_USER\", "")
+      subkeypath = TextBox1.Text
+      subkeypath = Replace(subkeypath, "HKCU\", "")
+      subkeypath = subkeypath.Replace("HKEY_CURRENT_USER\", "")
 
-      keypath = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(resultdata1, False)
+      subkey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(subkeypath, False)
 
     ElseIf Strings.Left(TextBox1.Text, 5) = "HKLM\" Or Strings.Left(TextBox1.Text, 19) = "HKEY_LOCAL_MACHINE\" Then
 
-      resultdata1 = TextBox1.Text
-      resultdata1 = Replace(resultdata1, "HKLM\", "")
-      resultdata1 = resultdata1.Replace("HKEY_LOCAL_MACHINE\", "")
+      subkeypath = TextBox1.Text
+      subkeypath = Replace(subkeypath, "HKLM\", "")
+      subkeypath = subkeypath.Replace("HKEY_LOCAL_MACHINE\", "")
 
-      keypath = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(resultdata1, False)
+      subkey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(subkeypath, False)
 
     ElseIf Strings.Left(TextBox1.Text, 5) = "HKCR\" Or Strings.Left(TextBox1.Text, 18) = "HKEY_CLASSES_ROOT\" Then
 
-      resultdata1 = TextBox1.Text
-      resultdata1 = Replace(resultdata1, "HKCR\", "")
-      resultdata1 = resultdata1.Replace("HKEY_CLASSES_ROOT\", "")
+      subkeypath = TextBox1.Text
+      subkeypath = Replace(subkeypath, "HKCR\", "")
+      subkeypath = subkeypath.Replace("HKEY_CLASSES_ROOT\", "")
 
-      keypath = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(resultdata1, False)
+      subkey = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(subkeypath, False)
 
     ElseIf Strings.Left(TextBox1.Text, 4) = "HKU\" Or Strings.Left(TextBox1.Text, 11) = "HKEY_USERS\" Then
 
-      resultdata1 = TextBox1.Text
-      resultdata1 = Replace(resultdata1, "HKU\", "")
-      resultdata1 = resultdata1.Replace("HKEY_USERS\", "")
+      subkeypath = TextBox1.Text
+      subkeypath = Replace(subkeypath, "HKU\", "")
+      subkeypath = subkeypath.Replace("HKEY_USERS\", "")
 
-      keypath = Microsoft.Win32.Registry.Users.OpenSubKey(resultdata1, False)
+      subkey = Microsoft.Win32.Registry.Users.OpenSubKey(subkeypath, False)
 
     Else
       '"HKCC\" Or "HKEY_CURRENT_CONFIG\"
-      resultdata1 = TextBox1.Text
+      subkeypath = TextBox1.Text
       ' Any text without one of the prefixes above ends up here and is opened under
       ' HKEY_CURRENT_CONFIG.
-      resultdata1 = Replace(resultdata1, "HKCC\", "")
-      resultdata1 = resultdata1.Replace("HKEY_CURRENT_CONFIG\", "")
-      keypath = Microsoft.Win32.Registry.CurrentConfig.OpenSubKey(resultdata1, False)
+      subkeypath = Replace(subkeypath, "HKCC\", "")
+      subkeypath = subkeypath.Replace("HKEY_CURRENT_CONFIG\", "")
+      subkey = Microsoft.Win32.Registry.CurrentConfig.OpenSubKey(subkeypath, False)
     End If
 
-    If keypath Is Nothing Then MsgBox("Key not exists.") : Exit Sub
-    keypath.Close()
+    If subkey Is Nothing Then MsgBox("Key not exists.") : Exit Sub
+    subkey.Close()
     ' Input of only a hive prefix leaves an empty subkey path. It is refused even though the open
     ' above succeeded.
-    If resultdata1.Length = 0 Then MsgBox("Can not select a root key.") : Exit Sub 'HKEY_CURRENT_USER\
+    If subkeypath.Length = 0 Then MsgBox("Can not select a root key.") : Exit Sub 'HKEY_CURRENT_USER\
 
 
     Dim myProcess As New Process()
