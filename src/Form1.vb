@@ -44,7 +44,7 @@ Public Class Form1
       writer.WriteLine("echo default system32 directory & cd /d %windir% & cd system32")
     End If
 
-    Dim valuename As String, valuedata As String, currentkey As String, modcount As Integer, linecount As Integer, line As String
+    Dim valuename As String, valuedata As String, currentkey As String, linecount As Integer, line As String
 
     valuename = ""
     valuedata = ""
@@ -61,9 +61,8 @@ Public Class Form1
 
       linecount += 1
       ' An extra label line is written before rows 5, 11, 17 and so on.
-      modcount = linecount Mod 6
 
-      If modcount = 5 Then
+      If linecount Mod 6 = 5 Then
         writer.WriteLine("echo " & Format(linecount, "000") & " & echo Created by Soltezo.example & echo do not delete this label")
       End If
 
@@ -90,7 +89,7 @@ Public Class Form1
           Dim mch As System.Text.RegularExpressions.MatchCollection
           Dim regpattern As New System.Text.RegularExpressions.Regex("^""(?<Data1>.*)""=hex\(b\):(?<Data2>.*)$")
 
-          mch = regpattern.Matches(line.ToString)
+          mch = regpattern.Matches(line)
           valuename = mch(0).Groups("Data1").Value
           valuedata = mch(0).Groups("Data2").Value
 
@@ -123,8 +122,8 @@ Public Class Form1
 
           Dim sb2 = New StringBuilder
           For i2 = 0 To s.Length - 1
-            If s(i2).ToString.Contains(":") Then
-              Dim parts = Split(s(i2).ToString, ":")
+            If s(i2).Contains(":") Then
+              Dim parts = Split(s(i2), ":")
               sb2.Append(parts(1))
             End If
           Next
@@ -132,7 +131,7 @@ Public Class Form1
           'save as
           Dim out = sb2.ToString
           ' reg.exe receives the QWORD in decimal, converted by CLng from the reversed hex digits.
-          out = CLng("&h" & out & "")
+          out = CLng("&h" & out)
 
           'print
           writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & currentkey & """ /v """ & valuename & """ /t REG_QWORD /d """ & out & """ /f")
@@ -160,15 +159,15 @@ Public Class Form1
 
           Dim sb2 = New StringBuilder
           For i2 = 0 To s.Length - 1
-            If s(i2).ToString.Contains(":") Then
-              Dim parts = Split(s(i2).ToString, ":")
+            If s(i2).Contains(":") Then
+              Dim parts = Split(s(i2), ":")
               sb2.Append(parts(1))
             End If
           Next
 
           'save as
           Dim out = sb2.ToString
-          out = CLng("&h" & out & "")
+          out = CLng("&h" & out)
 
           writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & currentkey & """ /ve /t REG_QWORD /d """ & out & """ /f")
 
@@ -177,7 +176,7 @@ Public Class Form1
           'reg parsing
           Dim mch As System.Text.RegularExpressions.MatchCollection
           Dim regpattern As New System.Text.RegularExpressions.Regex("^\@=""(?<Data1>.*)\""$")
-          mch = regpattern.Matches(line.ToString)
+          mch = regpattern.Matches(line)
           valuename = mch(0).Groups("Data1").Value
           valuename = Replace(valuename, "\\", "\")
           If Not valuename Is Nothing Then
@@ -219,7 +218,7 @@ Public Class Form1
               extractedlist.Add(Me.HexAsStringToCharactersAsString(char1))
             End If
           Next
-          Dim joined As Object = String.Join("", extractedlist.ToArray())
+          Dim joined As String = String.Join("", extractedlist.ToArray())
 
           'java : 43,3a,5c,50,72,6f,67,72,61,6d,20,46,69,6c,65,73,5c,4a,61,76,61,5c,6a,72,65,31,2e,36,2e,30,5f,30,35
           joined = Replace(joined, "\0", "")
@@ -283,7 +282,7 @@ Public Class Form1
           Dim mch As System.Text.RegularExpressions.MatchCollection
           Dim regpattern As New System.Text.RegularExpressions.Regex("^""(?<Data1>.*)""=""(?<Data2>.*)""$")
 
-          mch = regpattern.Matches(line.ToString)
+          mch = regpattern.Matches(line)
           valuename = mch(0).Groups("Data1").Value
           valuedata = mch(0).Groups("Data2").Value
 
@@ -304,7 +303,7 @@ Public Class Form1
           End If
 
           If Not valuedata Is Nothing Then
-            If Strings.Right(valuedata.ToString, 1) = "\" Then valuedata = valuedata & "\"
+            If Strings.Right(valuedata, 1) = "\" Then valuedata = valuedata & "\"
           End If
 
           writer.WriteLine("echo " & Format(linecount, "000") & " & reg.exe add """ & currentkey & """ /v """ & valuename & """ /d """ & valuedata & """ /f")
@@ -315,7 +314,7 @@ Public Class Form1
           Dim mch As System.Text.RegularExpressions.MatchCollection
           Dim regpattern As New System.Text.RegularExpressions.Regex("^""(?<Data1>.*)""=dword:(?<Data2>.*)$")
 
-          mch = regpattern.Matches(line.ToString)
+          mch = regpattern.Matches(line)
           valuename = mch(0).Groups("Data1").Value
           valuedata = mch(0).Groups("Data2").Value
           'for reg.exe`s condition
@@ -329,7 +328,7 @@ Public Class Form1
           Dim mch As System.Text.RegularExpressions.MatchCollection
           Dim regpattern As New System.Text.RegularExpressions.Regex("^""(?<Data1>.*)""=hex\(0\):$")
 
-          mch = regpattern.Matches(line.ToString)
+          mch = regpattern.Matches(line)
           valuename = mch(0).Groups("Data1").Value
 
           valuename = Replace(valuename, "%", "%%")
@@ -344,7 +343,7 @@ Public Class Form1
           Dim mch As System.Text.RegularExpressions.MatchCollection
           Dim regpattern As New System.Text.RegularExpressions.Regex("^""(?<Data1>.*)""=hex\(2\):(?<Data2>.*)$")
 
-          mch = regpattern.Matches(line.ToString)
+          mch = regpattern.Matches(line)
           valuename = mch(0).Groups("Data1").Value
           valuedata = mch(0).Groups("Data2").Value
 
@@ -394,7 +393,7 @@ Public Class Form1
           Dim mch As System.Text.RegularExpressions.MatchCollection
           Dim regpattern As New System.Text.RegularExpressions.Regex("^""(?<Data1>.*)""=hex\(7\):(?<Data2>.*)$")
 
-          mch = regpattern.Matches(line.ToString)
+          mch = regpattern.Matches(line)
 
           valuename = mch(0).Groups("Data1").Value
           valuedata = mch(0).Groups("Data2").Value
@@ -448,7 +447,7 @@ Public Class Form1
 
           Dim regpattern As New System.Text.RegularExpressions.Regex("^""(?<Data1>.*)""=hex:(?<Data2>.*)$")
 
-          mch = regpattern.Matches(line.ToString)
+          mch = regpattern.Matches(line)
 
           valuename = mch(0).Groups("Data1").Value
           valuedata = mch(0).Groups("Data2").Value
@@ -551,7 +550,7 @@ Public Class Form1
       writer.WriteLine("echo default system32 directory & cd /d %windir% & cd system32")
     End If
 
-    Dim valuename As String, valuedata As String, currentkey As String, modcount As Integer, linecount As Integer
+    Dim valuename As String, valuedata As String, currentkey As String, linecount As Integer
 
     valuename = ""
     valuedata = ""
@@ -565,9 +564,8 @@ Public Class Form1
       If line.Length = 0 Then Continue For
 
       linecount += 1
-      modcount = linecount Mod 6
 
-      If modcount = 5 Then
+      If linecount Mod 6 = 5 Then
         writer.WriteLine("echo " & Format(linecount, "000") & " & echo Created by Soltezo.example & echo do not delete this label")
       End If
 
@@ -587,7 +585,7 @@ Public Class Form1
           Dim mch As System.Text.RegularExpressions.MatchCollection
           Dim regpattern As New System.Text.RegularExpressions.Regex("^""(?<Data1>.*)""=hex\(b\):(?<Data2>.*)$")
 
-          mch = regpattern.Matches(line.ToString)
+          mch = regpattern.Matches(line)
           ' In the delete script only the value name is parsed, and the data group is ignored.
           valuename = mch(0).Groups("Data1").Value
 
@@ -613,7 +611,7 @@ Public Class Form1
           Dim mch As System.Text.RegularExpressions.MatchCollection
           Dim regpattern As New System.Text.RegularExpressions.Regex("^""(?<Data1>.*)""=""(?<Data2>.*)""$")
 
-          mch = regpattern.Matches(line.ToString)
+          mch = regpattern.Matches(line)
           valuename = mch(0).Groups("Data1").Value
 
           'for reg.exe`s condition
@@ -649,7 +647,7 @@ Public Class Form1
           Dim mch As System.Text.RegularExpressions.MatchCollection
           Dim regpattern As New System.Text.RegularExpressions.Regex("^""(?<Data1>.*)""=dword:(?<Data2>.*)$")
 
-          mch = regpattern.Matches(line.ToString)
+          mch = regpattern.Matches(line)
           valuename = mch(0).Groups("Data1").Value
           'for reg.exe`s condition
           valuename = Replace(valuename, "%", "%%")
@@ -664,7 +662,7 @@ Public Class Form1
           Dim mch As System.Text.RegularExpressions.MatchCollection
           Dim regpattern As New System.Text.RegularExpressions.Regex("^""(?<Data1>.*)""=hex\(2\):(?<Data2>.*)$")
 
-          mch = regpattern.Matches(line.ToString)
+          mch = regpattern.Matches(line)
           valuename = mch(0).Groups("Data1").Value
 
           'for reg.exe`s condition
@@ -682,7 +680,7 @@ Public Class Form1
           Dim mch As System.Text.RegularExpressions.MatchCollection
           Dim regpattern As New System.Text.RegularExpressions.Regex("^""(?<Data1>.*)""=hex\(7\):(?<Data2>.*)$")
 
-          mch = regpattern.Matches(line.ToString)
+          mch = regpattern.Matches(line)
           valuename = mch(0).Groups("Data1").Value
 
           'for reg.exe`s condition
@@ -698,7 +696,7 @@ Public Class Form1
           Dim mch As System.Text.RegularExpressions.MatchCollection
           Dim regpattern As New System.Text.RegularExpressions.Regex("^""(?<Data1>.*)""=hex:(?<Data2>.*)$")
 
-          mch = regpattern.Matches(line.ToString)
+          mch = regpattern.Matches(line)
           valuename = mch(0).Groups("Data1").Value
           'for reg.exe`s condition
           valuename = Replace(valuename, "%", "%%")
@@ -713,7 +711,7 @@ Public Class Form1
           Dim mch As System.Text.RegularExpressions.MatchCollection
           Dim regpattern As New System.Text.RegularExpressions.Regex("^""(?<Data1>.*)""=hex\(0\):(?<Data2>.*)$")
 
-          mch = regpattern.Matches(line.ToString)
+          mch = regpattern.Matches(line)
           valuename = mch(0).Groups("Data1").Value
 
           'for reg.exe`s condition
@@ -844,7 +842,7 @@ Public Class Form1
 
     For i As Integer = 0 To Length Step 2
       AnHex = HexString(i) & HexString(i + 1)
-      sb.Append(Chr(Val("&h" & AnHex & "")))
+      sb.Append(Chr(Val("&h" & AnHex)))
     Next
 
     Return sb.ToString
@@ -903,8 +901,7 @@ Public Class Form1
 
     For Each file As String In files
 
-      Dim fullPath As String = file
-      Dim stReader As New System.IO.StreamReader(fullPath)
+      Dim stReader As New System.IO.StreamReader(file)
 
       Dim line As String
       line = stReader.ReadLine
